@@ -40,20 +40,14 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub PlugInsSectionWithoutRowsLeavesStandardToolAlone()
-        Dim doc As New Xml.XmlDocument()
-        doc.Load(ConfigFile)
-        doc.SelectSingleNode("configuration/TypicalWinFormsApp/PlugIns").RemoveAll()
-        doc.Save(ConfigFile)
+        EmptyInConfig("configuration/TypicalWinFormsApp/PlugIns")
         Assert.Equal(1, StartAgain()(1))
     End Sub
 
     <Fact>
     Public Sub ClosingAddsThenUpdatesPositionAndSize()
+        EmptyInConfig("configuration/appSettings")
         Dim doc As New Xml.XmlDocument()
-        doc.Load(ConfigFile)
-        doc.SelectSingleNode("configuration/appSettings").RemoveAll()
-        doc.Save(ConfigFile)
-
         For Each bounds As Rectangle In {New Rectangle(120, 80, 400, 250), New Rectangle(130, 90, 410, 260)}
             Dim saved As Rectangle = CloseAt(bounds)
             doc.Load(ConfigFile)
@@ -69,6 +63,13 @@ Public Class Form1Tests
     <Fact>
     Public Sub OpensWhereItWasLastClosed()
         Assert.Equal(CloseAt(New Rectangle(140, 100, 420, 270)), StartAgain()(0))
+    End Sub
+
+    Private Sub EmptyInConfig(ByVal path As String)
+        Dim doc As New Xml.XmlDocument()
+        doc.Load(ConfigFile)
+        doc.SelectSingleNode(path).RemoveAll()
+        doc.Save(ConfigFile)
     End Sub
 
     Private Shared Function CloseAt(ByVal bounds As Rectangle) As Rectangle
