@@ -51,6 +51,10 @@ Public Class Form1
         Dim xmlDoc As New System.Xml.XmlDocument()
         ' Loading the configuration file never fetches external DTDs or entities.
         xmlDoc.XmlResolver = Nothing
+        ' Without the configuration file there is nothing to save into.
+        If Not System.IO.File.Exists(strFileName) Then
+            Return
+        End If
         xmlDoc.Load(strFileName)
 
         Dim nodeName As String
@@ -65,6 +69,11 @@ Public Class Form1
         Dim xmlAttValue As System.Xml.XmlAttribute
         Dim xmlAttKey As System.Xml.XmlAttribute
         Dim nodeList As System.Xml.XmlNodeList
+        ' A minimized window's own bounds are placeholders, so its normal bounds are saved instead.
+        Dim bounds As Rectangle = Me.Bounds
+        If Me.WindowState = FormWindowState.Minimized Then
+            bounds = Me.RestoreBounds
+        End If
 
         nodeName = "configuration/appSettings/add[@key='LastLeftTopPosition']"
         nodeList = xmlDoc.SelectNodes(nodeName)
@@ -84,7 +93,7 @@ Public Class Form1
 
         ' Stored as "left,top", for example "120,80", the form ReadAndApplySettings splits on the
         ' comma.
-        node.Attributes("value").Value = String.Format("{0},{1}", Me.Left, Me.Top)
+        node.Attributes("value").Value = String.Format("{0},{1}", bounds.Left, bounds.Top)
 
         nodeName = "configuration/appSettings/add[@key='LastSize']"
         nodeList = xmlDoc.SelectNodes(nodeName)
@@ -101,7 +110,7 @@ Public Class Form1
             appSettings.AppendChild(node)
         End If
 
-        node.Attributes("value").Value = String.Format("{0},{1}", Me.Width, Me.Height)
+        node.Attributes("value").Value = String.Format("{0},{1}", bounds.Width, bounds.Height)
 
         xmlDoc.Save(strFileName)
 

@@ -58,6 +58,10 @@ Public Class Form1Tests
             Assert.Equal(saved.Left & "," & saved.Top, position(0).Attributes("value").Value)
             Assert.Equal(saved.Width & "," & saved.Height, size(0).Attributes("value").Value)
         Next
+        ' Without its config file the program closes cleanly and writes none.
+        IO.File.Delete(ConfigFile)
+        CloseAt(New Rectangle(120, 80, 400, 250))
+        Assert.False(IO.File.Exists(ConfigFile))
     End Sub
 
     <Fact>
